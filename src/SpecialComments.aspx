@@ -1,10 +1,12 @@
-<%@ Page Trace="false" Language="VB" AutoEventWireup="false" CodeFile="SpecialComments.aspx.vb" Inherits="EMR_SpecialComments" %>
+<%@ Page Trace="false" Language="VB" AutoEventWireup="false" CodeBehind="SpecialComments.aspx.vb" Inherits="EMR_SpecialComments" %>
 <%@ Import Namespace="System.Web" %>
 
 <!DOCTYPE html>
 <html>
 <head>
     <title></title>
+    <script src="Scripts/jquery-1.10.2.min.js"></script>
+    <script src="Scripts/Common.js"></script>
     <style type="text/css">
        .Window 
     {
@@ -23,7 +25,7 @@
         $('#btSave').unbind('keyup');
         $('#btSave').bind("keyup", function (e) {
             if (e.altKey == true && e.keyCode == 83) {
-                document.__doPostBack('<%=btSave.ClientID %>', '');
+                __doPostBack('<%=btSave.ClientID %>', '');
                 return true;
             }
         });
