@@ -3,13 +3,13 @@
 cd "$(dirname "$0")"
 if [ "$1" = stop ]; then kill $(cat .pids); pg_ctlcluster 15 main stop; rm .pids; exit; fi
 set -e
-command -v fastcgi-mono-server4 nginx >/dev/null || { apt-get update; apt-get install -y mono-devel mono-fastcgi-server4 nginx-light; }
+dpkg -s mono-devel mono-fastcgi-server4 nginx-light >/dev/null 2>&1 || { apt-get update; apt-get install -y mono-devel mono-fastcgi-server4 nginx-light; }
 dotnet build src
 pg_ctlcluster 15 main start || true
-su postgres -c "psql -c \"CREATE ROLE emr LOGIN PASSWORD 'emr'\" && createdb -O emr emr" || true
+su postgres -c "psql -c \"CREATE ROLE emr LOGIN PASSWORD 'emr'\"; createdb -O emr emr" 2>/dev/null || true
 PGPASSWORD=emr psql -q -h 127.0.0.1 -U emr -f src/OpConsult.sql emr
 ln -sf ../stubs/Login.aspx src/Login.aspx
-PATH=$PWD/stubs:$PATH MONO_IOMAP=all fastcgi-mono-server4 /applications=/:$PWD/src /socket=tcp:127.0.0.1:9001 >.fastcgi.log 2>&1 &
+PATH=$PWD/stubs:$PATH fastcgi-mono-server4 /applications=/:$PWD/src /socket=tcp:127.0.0.1:9001 >.fastcgi.log 2>&1 &
 echo $! >.pids
 nginx -p $PWD -c stubs/nginx.conf &
 echo $! >>.pids
