@@ -89,6 +89,7 @@ Partial Public Class EMR_SpecialComments
 
 
             oDtoOpConsult = bizOpConsult.GetOpConsultation(oDtoOpConsult.VisitSlNo, oDtoOpConsult.PatientNo, oDtoOpConsult.DoctorCode, "N")
+            If Not bizOpConsult.IsEditable(oDtoOpConsult.VisitSlNo, oDtoOpConsult.PatientNo, oDtoOpConsult.DoctorCode) Then Throw New System.Exception("Consultation is not editable")
 
             If oDtoOpConsult.OpnKey = 0 Then
                 Dim VisitDate As Date
@@ -129,9 +130,7 @@ Partial Public Class EMR_SpecialComments
 
         If txtComp.Value.Trim.Length > 0 Then
 
-            Save()
-
-            If Request("SinglePage") = "Y" Then
+            If Save() AndAlso Request("SinglePage") = "Y" Then
                 Me.RunScript("CloseWindow();")
             End If
         Else

@@ -85,9 +85,12 @@ Public Class SpecialCommentsTests
         Save("Note")
         Sql("UPDATE op_consult SET closed = true WHERE visit_sl_no = @v")
         Assert.Contains(DisableAll, Open(Url()))
+        Assert.Contains("ShowError('Error','Failed to save Data');", Save("Changed", ""))
+        Assert.Equal("Note", Box())
     End Sub
 
     <Fact> Sub Job8_SinglePageClosesTheWindowAfterSave()
+        Assert.DoesNotContain("CloseWindow();", Save("Note", "&VisitDate=bad&SinglePage=Y"))
         Assert.Contains("CloseWindow();", Save("Note", "&VisitDate=15/12/2026&SinglePage=Y"))
         Assert.DoesNotContain("CloseWindow();", Save("Note"))
     End Sub
