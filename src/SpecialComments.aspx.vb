@@ -33,18 +33,18 @@ Partial Public Class EMR_SpecialComments
 
     Private Function LoadComment() As Boolean
 
-        Dim bizClinoteType As New OpConsultBLL
-        Dim oDtoClinoteType As New OpConsultDto
+        Dim bizOpConsult As New OpConsultBLL
+        Dim oDtoOpConsult As New OpConsultDto
 
-        oDtoClinoteType.DoctorCode = Request("DoCode")
-        oDtoClinoteType.VisitSlNo = Request("VisitNo")
+        oDtoOpConsult.DoctorCode = Request("DoCode")
+        oDtoOpConsult.VisitSlNo = Request("VisitNo")
 
-        oDtoClinoteType.PatientNo = Request("pt_no")
-        oDtoClinoteType.UserCode = Session("UserCode")
+        oDtoOpConsult.PatientNo = Request("pt_no")
+        oDtoOpConsult.UserCode = Session("UserCode")
 
-        oDtoClinoteType = bizClinoteType.GetOpConsultation(oDtoClinoteType.VisitSlNo, oDtoClinoteType.PatientNo, oDtoClinoteType.DoctorCode, "N")
+        oDtoOpConsult = bizOpConsult.GetOpConsultation(oDtoOpConsult.VisitSlNo, oDtoOpConsult.PatientNo, oDtoOpConsult.DoctorCode, "N")
 
-        txtComp.Value = oDtoClinoteType.SpecialComments
+        txtComp.Value = oDtoOpConsult.SpecialComments
 
         If txtComp.Value = String.Empty Then
             txtComp.Focus()
@@ -57,9 +57,8 @@ Partial Public Class EMR_SpecialComments
     Private Sub DisableControls()
         Try
 
-            Dim bizclinote As New OpConsultBLL
-            Dim iseditable As Boolean = bizclinote.IsEditable(Request("VisitNo"), Request("pt_no"), Request("DoCode"))
-            If iseditable = False Then
+            Dim bizOpConsult As New OpConsultBLL
+            If Not bizOpConsult.IsEditable(Request("VisitNo"), Request("pt_no"), Request("DoCode")) Then
                 Me.RunScript("$(document).ready(function() {    $('input, select,  textarea').attr('disabled','disabled'); });")
             End If
         Catch ex As Exception
